@@ -704,12 +704,12 @@ Public Class Wizard
             With pathCreator
                 ' a directory selected?  add it
                 For I As Integer = 0 To SourceFolderPaths.Count - 1
-                    .AddDirectoryPath(SourceFolderPaths(I), IO.SearchOption.AllDirectories, DestinationPath, TargetPathMethod.TruncateRoot)
+                    .AddDirectoryPath(SourceFolderPaths(I), IO.SearchOption.AllDirectories, DestinationPath, TargetPathMethod.RecurseOriginatingPath)
                 Next
 
                 ' add any additional files (for bookmarks etc)
                 For I As Integer = 0 To SourceFilePaths.Count - 1
-                    .AddFilePath(SourceFilePaths(I), DestinationPath, TargetPathMethod.TruncateRoot)
+                    .AddFilePath(SourceFilePaths(I), DestinationPath, TargetPathMethod.RecurseOriginatingPath)
                 Next
 
                 'do not perform the duplicate check
@@ -734,7 +734,7 @@ Public Class Wizard
                 End With
 
                 ' treat the file filter as an exclusion
-                .FileFilterType = FileAndDirectoryPaths.FileFilterMeaning.FilterIsExclusion
+                .FileFilterType = FileAndDirectoryPaths.FileFilterMeaning.Exclusions
 
                 ' now build the paths
                 .CreatePaths()
@@ -820,7 +820,7 @@ Public Class Wizard
                 btn_Cancel.Enabled = False
 
                 ' The largest files are copied first.
-                fileCopier.StartOperation(e.SourceAndTargetEnumerable, FileCopier.FileCopyOrder.LargestFirst)
+                fileCopier.StartOperation(e.SourceAndTargetEnumerable, FileCopier.FileCopyOrder.DescendingBySize)
 
             Else
                 ' there are no paths to copy -- don't continue

@@ -776,7 +776,7 @@ Public Class FileAndDirectoryPaths
 
                                 XSubElement = New XElement("FileFilters")
                                 With XSubElement
-                                    .Add(From filter In Me._fileFilter(True) Select New XElement("Filter", filter))
+                                    .Add(From filter In Me._fileFilter.Result(True) Select New XElement("Filter", filter))
                                 End With
                                 .Add(XSubElement)
                             End With
@@ -828,7 +828,7 @@ Public Class FileAndDirectoryPaths
 
                                 XSubElement = New XElement("FileFilters")
                                 With XSubElement
-                                    .Add(From filter In Me._fileFilter(True) Select New XElement("Filter", filter))
+                                    .Add(From filter In Me._fileFilter.Result(True) Select New XElement("Filter", filter))
                                 End With
                                 .Add(XSubElement)
                             End With
@@ -1020,7 +1020,7 @@ Public Class FileAndDirectoryPaths
 
                         'filter type is known
                         'get file filter pattern
-                        Dim fileFilterPattern As String() = Me._fileFilter(False) 'get pattern that contains no "*." prefix
+                        Dim fileFilterPattern As String() = Me._fileFilter.Result(False) 'get pattern that contains no "*." prefix
 
                         ' An empty pattern list turns the filter off for both Inclusions and
                         ' Exclusions.

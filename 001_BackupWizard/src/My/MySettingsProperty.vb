@@ -51,4 +51,14 @@ Namespace My
             End Get
         End Property
     End Class
+
+    Friend Module MySettingsProperty
+
+        Friend ReadOnly Property Settings() As Global.Backup_Wizard.My.MySettings
+            Get
+                Return Global.Backup_Wizard.My.MySettings.Default
+            End Get
+        End Property
+
+    End Module
 End Namespace

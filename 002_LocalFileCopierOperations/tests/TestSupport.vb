@@ -1,0 +1,90 @@
+Imports System.Threading
+
+' The copier and the path builder keep their run state in Shared fields, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' A folder under the system's temp folder, removed with everything in it on Dispose.
+''' </summary>
+Friend NotInheritable Class TempFolder
+    Implements IDisposable
+
+    Public ReadOnly Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "lfc-tests-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Path)
+    End Sub
+
+    ''' <summary>
+    ''' Writes a file under the folder, making its folders, and returns its full path.
+    ''' </summary>
+    Public Function WriteFile(ByVal relativePath As String, ByVal content As String) As String
+        Dim full As String = IO.Path.Combine(Path, relativePath)
+        Directory.CreateDirectory(IO.Path.GetDirectoryName(full))
+        File.WriteAllText(full, content)
+        Return full
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(Path) Then Directory.Delete(Path, True)
+    End Sub
+End Class
+
+''' <summary>
+''' The test's own source and target pair, as a caller of FileCopier implements it.
+''' </summary>
+Friend Class CopyPair
+    Implements ILocalFileCopy
+
+    Public Sub New(ByVal source As String, ByVal target As String, ByVal action As ILocalFileCopy.ActionIfTargetExists)
+        SourceFilePath = source
+        TargetFilePath = target
+        CopyAction = action
+    End Sub
+
+    Public ReadOnly Property SourceFilePath As String Implements ILocalFileCopy.SourceFilePath
+    Public ReadOnly Property TargetFilePath As String Implements ILocalFileCopy.TargetFilePath
+    Public ReadOnly Property CopyAction As ILocalFileCopy.ActionIfTargetExists Implements ILocalFileCopy.CopyAction
+End Class
+
+Friend Module Pump
+
+    ''' <summary>
+    ''' Pumps this thread's messages, as the program's message loop does, until the condition
+    ''' holds; fails after the given time.
+    ''' </summary>
+    Public Sub PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        While Not condition() AndAlso clock.Elapsed.TotalSeconds < seconds
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+        Assert.True(condition(), "Timed out waiting for the operation.")
+    End Sub
+
+    ''' <summary>
+    ''' Runs a copy to its end, with the completion marshalled back to this thread as it is to a
+    ''' form's; returns the completion and the number of progress reports before it.
+    ''' </summary>
+    Public Function RunCopier(ByVal copier As FileCopier, ByVal pairs As IEnumerable(Of ILocalFileCopy),
+                              Optional ByVal order As FileCopier.FileCopyOrder = FileCopier.FileCopyOrder.SourceFilePath,
+                              Optional ByVal cancelAtOnce As Boolean = False) As Tuple(Of FileCopier.OperationCompleteEventArgs, Integer)
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim result As FileCopier.OperationCompleteEventArgs = Nothing
+        Dim progressReports As Integer = 0
+        Dim onProgress As FileCopier.ProgressChangedEventHandler = Sub(s, e) If result Is Nothing Then progressReports += 1
+        Dim onComplete As FileCopier.OperationCompleteEventHandler = Sub(s, e) result = e
+        AddHandler copier.ProgressChanged, onProgress
+        AddHandler copier.OperationComplete, onComplete
+        Try
+            copier.StartOperation(pairs, order)
+            If cancelAtOnce Then copier.CancelOperation()
+            PumpUntil(Function() result IsNot Nothing)
+        Finally
+            RemoveHandler copier.ProgressChanged, onProgress
+            RemoveHandler copier.OperationComplete, onComplete
+        End Try
+        Return Tuple.Create(result, progressReports)
+    End Function
+
+End Module
