@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Threading
 
 ' The forms share one display and the library's Shared run state, so tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -16,15 +15,6 @@ Friend Module WizardDriver
         Application.DoEvents()
         Return w
     End Function
-
-    Public Sub PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
-        Dim clock As Stopwatch = Stopwatch.StartNew()
-        While Not condition() AndAlso clock.Elapsed.TotalSeconds < seconds
-            Application.DoEvents()
-            Thread.Sleep(10)
-        End While
-        Assert.True(condition(), "Timed out.")
-    End Sub
 
     Public Function FindButton(ByVal parent As Control, ByVal caption As String) As Button
         For Each child As Control In parent.Controls

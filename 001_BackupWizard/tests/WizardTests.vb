@@ -80,71 +80,66 @@ Public Class WizardTests
     ''' <summary>
     ''' Picks a destination whose Backup folder lands in the given folder, and moves on. The
     ''' wizard makes that folder from the item's first three characters; a relative one lands in
-    ''' the current folder, which the test points at its own temp folder.
+    ''' the current folder, which the test points at its own temp folder meanwhile.
     ''' </summary>
     Private Shared Sub ChooseDestinationIn(ByVal w As Wizard, ByVal folder As String)
+        Dim startFolder As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = folder
-        w.cbDestination.Properties.Items.Add("T1_ - test")
-        w.cbDestination.SelectedItem = "T1_ - test"
-        Click(w, "Next >")
+        Try
+            w.cbDestination.Properties.Items.Add("T1_ - test")
+            w.cbDestination.SelectedItem = "T1_ - test"
+            Click(w, "Next >")
+        Finally
+            Environment.CurrentDirectory = startFolder
+        End Try
     End Sub
 
     <Fact>
     Public Sub Step2_RefusesNextWithNoDrive_ThenMakesTheBackupFolder_AndTheSummaryShowsTheChoices()
-        Dim startFolder As String = Environment.CurrentDirectory
         Using temp As New TempFolder, w As Wizard = OpenWizard()
-            Try
-                GoToStep2(w)
-                Assert.Equal({"Backup: You need to select a destination drive"}, MessagesShownBy(Sub() Click(w, "Next >")))
-                Assert.Same(w.WizardPage2, w.WizardControl1.SelectedPage)
+            GoToStep2(w)
+            Assert.Equal({"Backup: You need to select a destination drive"}, MessagesShownBy(Sub() Click(w, "Next >")))
+            Assert.Same(w.WizardPage2, w.WizardControl1.SelectedPage)
 
-                Click(w, "Refresh")
-                Dim ready As String() = DriveInfo.GetDrives().Where(Function(d) d.IsReady).Select(Function(d) d.Name).ToArray()
-                Assert.NotEmpty(w.cbDestination.Properties.Items)
-                Assert.All(w.cbDestination.Properties.Items.Cast(Of String)(), Sub(item) Assert.Contains(ready, Function(name) item.StartsWith(name & " - ")))
+            Click(w, "Refresh")
+            Dim ready As String() = DriveInfo.GetDrives().Where(Function(d) d.IsReady).Select(Function(d) d.Name).ToArray()
+            Assert.NotEmpty(w.cbDestination.Properties.Items)
+            Assert.All(w.cbDestination.Properties.Items.Cast(Of String)(), Sub(item) Assert.Contains(ready, Function(name) item.StartsWith(name & " - ")))
 
-                ChooseDestinationIn(w, temp.Path)
+            ChooseDestinationIn(w, temp.Path)
 
-                Assert.Same(w.WizardPage3, w.WizardControl1.SelectedPage)
-                Assert.True(Directory.Exists(Path.Combine(temp.Path, "T1_Backup")))
-                Assert.Equal("T1_Backup", w.tb_DestinationPath.Text)
-                Assert.Equal({Wizard.ReturnShortString(MyDocuments, 75), Wizard.ReturnShortString(MyMusic, 75)}, w.ListBoxControl1.Items.Cast(Of String)())
-            Finally
-                Environment.CurrentDirectory = startFolder
-            End Try
+            Assert.Same(w.WizardPage3, w.WizardControl1.SelectedPage)
+            Assert.True(Directory.Exists(Path.Combine(temp.Path, "T1_Backup")))
+            Assert.Equal("T1_Backup", w.tb_DestinationPath.Text)
+            Assert.Equal({Wizard.ReturnShortString(MyDocuments, 75), Wizard.ReturnShortString(MyMusic, 75)}, w.ListBoxControl1.Items.Cast(Of String)())
         End Using
     End Sub
 
     <Fact>
     Public Sub Step3_TogglesDetails_StartBackupShowsTheLibrarysRefusalOfAPathWithoutADriveLetter_AndStopBackupEnds()
-        Dim startFolder As String = Environment.CurrentDirectory
         Using temp As New TempFolder, w As Wizard = OpenWizard()
-            Try
-                GoToStep2(w)
-                ChooseDestinationIn(w, temp.Path)
-                Click(w, "Next >")
-                Assert.Same(w.WizardPage4, w.WizardControl1.SelectedPage)
-                Assert.False(FindButton(w, "Next >").Enabled)
+            GoToStep2(w)
+            ChooseDestinationIn(w, temp.Path)
+            Click(w, "Next >")
+            Assert.Same(w.WizardPage4, w.WizardControl1.SelectedPage)
+            Assert.False(FindButton(w, "Next >").Enabled)
 
-                Click(w, "Show Details")
-                Assert.True(w.lblFileCopyRate.Visible AndAlso w.lblEstimatedCompletion.Visible AndAlso w.lblProgressByCount.Visible)
-                Click(w, "Hide Details")
-                Assert.False(w.lblFileCopyRate.Visible OrElse w.lblEstimatedCompletion.Visible OrElse w.lblProgressByCount.Visible)
+            Click(w, "Show Details")
+            Assert.True(w.lblFileCopyRate.Visible AndAlso w.lblEstimatedCompletion.Visible AndAlso w.lblProgressByCount.Visible)
+            Click(w, "Hide Details")
+            Assert.False(w.lblFileCopyRate.Visible OrElse w.lblEstimatedCompletion.Visible OrElse w.lblProgressByCount.Visible)
 
-                Dim shown As List(Of String) = MessagesShownBy(Sub() Click(w, "Start Backup"))
-                Dim message As String = Assert.Single(shown)
-                Assert.StartsWith("Exception Thrown: Sorry an error has occurred:", message)
-                Assert.Contains("The source directory drive specified is malformed.", message)
-                Assert.False(w.btn_Start.Enabled)
+            Dim shown As List(Of String) = MessagesShownBy(Sub() Click(w, "Start Backup"))
+            Dim message As String = Assert.Single(shown)
+            Assert.StartsWith("Exception Thrown: Sorry an error has occurred:", message)
+            Assert.Contains("The source directory drive specified is malformed.", message)
+            Assert.False(w.btn_Start.Enabled)
 
-                Click(w, "Stop Backup")
-                Assert.Same(w.CompletionWizardPage1, w.WizardControl1.SelectedPage)
-                Assert.False(FindButton(w, "< Back").Enabled)
-                Click(w, "Finish")
-                Assert.False(w.Visible)
-            Finally
-                Environment.CurrentDirectory = startFolder
-            End Try
+            Click(w, "Stop Backup")
+            Assert.Same(w.CompletionWizardPage1, w.WizardControl1.SelectedPage)
+            Assert.False(FindButton(w, "< Back").Enabled)
+            Click(w, "Finish")
+            Assert.False(w.Visible)
         End Using
     End Sub
 

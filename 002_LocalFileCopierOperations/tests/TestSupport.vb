@@ -4,33 +4,6 @@ Imports System.Threading
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' A folder under the system's temp folder, removed with everything in it on Dispose.
-''' </summary>
-Friend NotInheritable Class TempFolder
-    Implements IDisposable
-
-    Public ReadOnly Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "lfc-tests-" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(Path)
-    End Sub
-
-    ''' <summary>
-    ''' Writes a file under the folder, making its folders, and returns its full path.
-    ''' </summary>
-    Public Function WriteFile(ByVal relativePath As String, ByVal content As String) As String
-        Dim full As String = IO.Path.Combine(Path, relativePath)
-        Directory.CreateDirectory(IO.Path.GetDirectoryName(full))
-        File.WriteAllText(full, content)
-        Return full
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Directory.Exists(Path) Then Directory.Delete(Path, True)
-    End Sub
-End Class
-
-''' <summary>
 ''' The test's own source and target pair, as a caller of FileCopier implements it.
 ''' </summary>
 Friend Class CopyPair
@@ -47,20 +20,7 @@ Friend Class CopyPair
     Public ReadOnly Property CopyAction As ILocalFileCopy.ActionIfTargetExists Implements ILocalFileCopy.CopyAction
 End Class
 
-Friend Module Pump
-
-    ''' <summary>
-    ''' Pumps this thread's messages, as the program's message loop does, until the condition
-    ''' holds; fails after the given time.
-    ''' </summary>
-    Public Sub PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
-        Dim clock As Stopwatch = Stopwatch.StartNew()
-        While Not condition() AndAlso clock.Elapsed.TotalSeconds < seconds
-            Application.DoEvents()
-            Thread.Sleep(10)
-        End While
-        Assert.True(condition(), "Timed out waiting for the operation.")
-    End Sub
+Friend Module Copying
 
     ''' <summary>
     ''' Runs a copy to its end, with the completion marshalled back to this thread as it is to a

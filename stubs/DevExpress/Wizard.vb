@@ -254,8 +254,7 @@ Namespace XtraWizard
             End Get
             Set(ByVal value As Boolean)
                 _allowNext = value
-                Dim wizard As WizardControl = TryCast(Parent, WizardControl)
-                If wizard IsNot Nothing Then wizard.UpdateAllowed(Me)
+                UpdateWizardButtons()
             End Set
         End Property
 
@@ -265,10 +264,14 @@ Namespace XtraWizard
             End Get
             Set(ByVal value As Boolean)
                 _allowBack = value
-                Dim wizard As WizardControl = TryCast(Parent, WizardControl)
-                If wizard IsNot Nothing Then wizard.UpdateAllowed(Me)
+                UpdateWizardButtons()
             End Set
         End Property
+
+        Private Sub UpdateWizardButtons()
+            Dim wizard As WizardControl = TryCast(Parent, WizardControl)
+            If wizard IsNot Nothing Then wizard.UpdateAllowed(Me)
+        End Sub
 
         ''' <summary>
         ''' Sets a text that the page or its wizard draws, and repaints both.
