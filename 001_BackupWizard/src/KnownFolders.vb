@@ -1,5 +1,3 @@
-Imports System.Runtime.InteropServices
-
 ''' <summary>
 ''' Finds a known folder's path through the Windows known-folder API. Where that API cannot be
 ''' reached, GetPath throws and the caller carries on without the folder.

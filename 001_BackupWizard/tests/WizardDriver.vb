@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ' The forms share one display and the library's Shared run state, so tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

@@ -1,5 +1,3 @@
-Imports System.Threading
-
 ' Shared by the library's and the wizard's tests.
 
 ''' <summary>

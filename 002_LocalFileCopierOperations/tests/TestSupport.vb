@@ -1,5 +1,3 @@
-Imports System.Threading
-
 ' The copier and the path builder keep their run state in Shared fields, so tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

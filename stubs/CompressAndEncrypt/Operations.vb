@@ -2,10 +2,6 @@
 ' through. It holds only the two calls the library makes: an object graph serialized and written
 ' GZip-compressed to a file, and read back. No key is given anywhere, so encryption is refused.
 
-Imports System.IO
-Imports System.IO.Compression
-Imports System.Runtime.Serialization.Formatters.Binary
-
 Namespace CAE
 
     Public NotInheritable Class Operations

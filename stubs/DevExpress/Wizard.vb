@@ -97,12 +97,11 @@ Namespace XtraWizard
         ''' Puts Back, Next, Cancel and Finish into their usual state for the selected page.
         ''' </summary>
         Private Sub ResetButtons()
-            Dim exterior As Boolean = TypeOf _selectedPage Is CompletionWizardPage
-            For Each b As WizardButton In {_prevButton, _nextButton, _cancelButton, _finishButton}
-                b.Visible = True
-            Next
-            _nextButton.Visible = Not exterior
-            _finishButton.Visible = exterior
+            Dim finishing As Boolean = TypeOf _selectedPage Is CompletionWizardPage
+            _prevButton.Visible = True
+            _cancelButton.Visible = True
+            _nextButton.Visible = Not finishing
+            _finishButton.Visible = finishing
             UpdateAllowed(_selectedPage)
             LayoutButtons()
         End Sub
@@ -126,7 +125,7 @@ Namespace XtraWizard
             Return TypeOf page Is WelcomeWizardPage OrElse TypeOf page Is CompletionWizardPage
         End Function
 
-        Friend Sub ShowSelectedPage()
+        Private Sub ShowSelectedPage()
             For Each p As BaseWizardPage In _pages
                 p.Visible = p Is _selectedPage
             Next
