@@ -11,7 +11,6 @@ Namespace XtraWizard
         Private Const HeaderHeight As Integer = 64
         Private Const PageMargin As Integer = 16
 
-        Private ReadOnly _pages As New WizardPageCollection(Me)
         Private _selectedPage As BaseWizardPage
         Private _imageWidth As Integer = 164
         Private _formLoaded As Boolean
@@ -19,6 +18,7 @@ Namespace XtraWizard
         Friend ReadOnly ButtonBar As New Panel With {.Dock = DockStyle.Bottom, .Height = 47}
         Private ReadOnly _prevButton, _nextButton, _cancelButton, _finishButton As WizardButton
 
+        Public ReadOnly Property Pages As New WizardPageCollection(Me)
         Public ReadOnly Property HeaderImageOptions As New WizardImageOptions(Me)
         Public ReadOnly Property ImageOptions As New WizardImageOptions(Me)
 
@@ -36,13 +36,8 @@ Namespace XtraWizard
             AddHandler _prevButton.Click, Sub() MoveBy(-1)
             AddHandler _nextButton.Click, Sub() MoveBy(1)
             AddHandler _finishButton.Click, Sub() RaiseEvent FinishClick(Me, New CancelEventArgs())
+            AddHandler ButtonBar.Resize, Sub() LayoutButtons()
         End Sub
-
-        Public ReadOnly Property Pages As WizardPageCollection
-            Get
-                Return _pages
-            End Get
-        End Property
 
         Public Property ImageWidth As Integer
             Get
@@ -79,8 +74,8 @@ Namespace XtraWizard
         End Sub
 
         Private Sub MoveBy(ByVal offset As Integer)
-            Dim index As Integer = _pages.IndexOf(_selectedPage) + offset
-            If index >= 0 AndAlso index < _pages.Count Then SelectedPage = _pages(index)
+            Dim index As Integer = Pages.IndexOf(_selectedPage) + offset
+            If index >= 0 AndAlso index < Pages.Count Then SelectedPage = Pages(index)
         End Sub
 
         ''' <summary>
@@ -103,14 +98,13 @@ Namespace XtraWizard
             _nextButton.Visible = Not finishing
             _finishButton.Visible = finishing
             UpdateAllowed(_selectedPage)
-            LayoutButtons()
         End Sub
 
         Friend Sub UpdateAllowed(ByVal page As BaseWizardPage)
             If page Is Nothing OrElse page IsNot _selectedPage Then Exit Sub
-            Dim index As Integer = _pages.IndexOf(page)
+            Dim index As Integer = Pages.IndexOf(page)
             _prevButton.Enabled = page.AllowBack AndAlso index > 0
-            _nextButton.Enabled = page.AllowNext AndAlso index < _pages.Count - 1
+            _nextButton.Enabled = page.AllowNext AndAlso index < Pages.Count - 1
         End Sub
 
         Private Sub LayoutButtons()
@@ -126,7 +120,7 @@ Namespace XtraWizard
         End Function
 
         Private Sub ShowSelectedPage()
-            For Each p As BaseWizardPage In _pages
+            For Each p As BaseWizardPage In Pages
                 p.Visible = p Is _selectedPage
             Next
             If _selectedPage IsNot Nothing Then
@@ -143,7 +137,6 @@ Namespace XtraWizard
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
             MyBase.OnResize(e)
             ShowSelectedPage()
-            LayoutButtons()
         End Sub
 
         ''' <summary>
@@ -153,7 +146,7 @@ Namespace XtraWizard
             MyBase.OnControlAdded(e)
             Dim page As BaseWizardPage = TryCast(e.Control, BaseWizardPage)
             If page Is Nothing Then Exit Sub
-            If Not _pages.Contains(page) Then _pages.Add(page)
+            If Not Pages.Contains(page) Then Pages.Add(page)
             If _selectedPage Is Nothing Then _selectedPage = page
             ShowSelectedPage()
             ResetButtons()
