@@ -317,7 +317,7 @@ Public Class Wizard
             ' such as after Finish, are not blocked.
             Try
                 'Is the program currently busy?
-                If pathCreator.OperationCurrentlyBusy Or
+                If pathCreator.OperationCurrentlyBusy OrElse
                    fileCopier.OperationCurrentlyBusy Then
                     Dim sb As New System.Text.StringBuilder
                     sb.AppendLine("The program is currently busy copying one or")
@@ -469,13 +469,15 @@ Public Class Wizard
 
                 ' Creating and deleting a probe file checks that the folder can be written to,
                 ' since an existing Backup folder skips the create above. A failure cancels the
-                ' move to the summary page.
+                ' move to the summary page. The probe's name is new, so no file of the user's is
+                ' touched.
+                Dim TestFilePath As String = DestinationPath & "\" & Guid.NewGuid.ToString & ".txt"
                 Try
-                    Dim TestFile As IO.FileStream = IO.File.Create(DestinationPath & "\test.txt")
+                    Dim TestFile As IO.FileStream = IO.File.Create(TestFilePath)
                     TestFile.Close()
-                    IO.File.Delete(DestinationPath & "\test.txt")
+                    IO.File.Delete(TestFilePath)
                 Catch ex As Exception
-                    If ex.Message.ToString = "Access to the path '" & DestinationPath & "\test.txt' is denied." Then
+                    If ex.Message.ToString = "Access to the path '" & TestFilePath & "' is denied." Then
                         XtraMessageBox.Show("Access to the path '" & DestinationPath & "' is denied." & vbCrLf & vbCrLf & "Try using a different external drive.", "Program Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     ElseIf ex.Message.Contains("The media is write protected.") Then
                         XtraMessageBox.Show("The drive you are trying to use (" & System.IO.Path.GetPathRoot(DestinationPath) & ") is write protected, meaning it cannot be written to." & vbCrLf & vbCrLf & "Some USB memory sticks have a switch on the side to turn on/off write protection, if so ensure it is set correctly." & vbCrLf & vbCrLf & "If not try using a different external drive.", "Program Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -537,7 +539,7 @@ Public Class Wizard
 
         'Refresh the combo box to show any additional drives plugged in
         For Each d As System.IO.DriveInfo In System.IO.DriveInfo.GetDrives
-            If d.IsReady = True And d.Name <> "C:\" Then
+            If d.IsReady = True And d.Name <> "C:\" And d.DriveType <> System.IO.DriveType.CDRom Then
                 cbDestination.Properties.Items.Add(d.Name & " - " & d.VolumeLabel)
             End If
         Next
@@ -789,7 +791,7 @@ Public Class Wizard
         lblTimeElapsed.Text = ""
 
         If e.OperationException IsNot Nothing Then
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
             XtraMessageBox.Show(e.OperationException.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             ' Any path-building error closes the form after the message, and nothing is copied.
             Me.Close()
@@ -803,8 +805,8 @@ Public Class Wizard
             If e.SourceAndTargetEnumerable IsNot Nothing AndAlso
                e.SourceAndTargetEnumerable.Count > 0 Then
 
-                ' With no paths to copy no copier is created, so the copier's OperationComplete
-                ' never fires and the completion page is not shown.
+                ' With no paths to copy no copier is created; the Else below shows the
+                ' completion page instead.
                 fileCopier = New FileCopier
                 fileCopier.EmptyDirectories = e.EmptyDirectories
                 fileCopier.CompletionEstimateDelaySeconds = 30
@@ -823,7 +825,12 @@ Public Class Wizard
                 fileCopier.StartOperation(e.SourceAndTargetEnumerable, FileCopier.FileCopyOrder.DescendingBySize)
 
             Else
-                ' there are no paths to copy -- don't continue
+                ' there are no paths to copy -- the run ends on the completion page
+                CompletionWizardPage1.Text = "The Operation Completed - No Files To Copy"
+                WizardControl1.SelectedPage = CompletionWizardPage1
+                CompletionWizardPage1.AllowBack = False
+                CompletionWizardPage1.FinishText = ""
+                btnShowLog.Visible = False
             End If
 
         End If

@@ -106,10 +106,12 @@ Public Class WizardTests
             Assert.NotEmpty(w.cbDestination.Properties.Items)
             Assert.All(w.cbDestination.Properties.Items.Cast(Of String)(), Sub(item) Assert.Contains(ready, Function(name) item.StartsWith(name & " - ")))
 
+            ' A file of the user's in the Backup folder outlasts the folder's write check.
+            Dim usersFile As String = temp.WriteFile(Path.Combine("T1_Backup", "test.txt"), "the user's own")
             ChooseDestinationIn(w, temp.Path)
 
             Assert.Same(w.WizardPage3, w.WizardControl1.SelectedPage)
-            Assert.True(Directory.Exists(Path.Combine(temp.Path, "T1_Backup")))
+            Assert.Equal("the user's own", File.ReadAllText(usersFile))
             Assert.Equal("T1_Backup", w.tb_DestinationPath.Text)
             Assert.Equal({Wizard.ReturnShortString(MyDocuments, 75), Wizard.ReturnShortString(MyMusic, 75)}, w.ListBoxControl1.Items.Cast(Of String)())
         End Using

@@ -597,6 +597,7 @@ Public Class FileAndDirectoryPaths
                             'directory is empty
                             'use trick to create a yet unused target path
                             Dim tempFileName As String = Path.Combine(directoryName, Utilities.PlaceholderFileName)
+                            Dim pairsBeforePlaceholder As Integer = _sourceAndTarget.Count
                             ' An empty directory still needs a target directory. A placeholder
                             ' file path inside it goes through the normal target-path logic,
                             ' so TargetPathMethod and the find-and-replace shape the result.
@@ -607,11 +608,11 @@ Public Class FileAndDirectoryPaths
                                                     directoryCopySetupCollectionItem.TargetPathMethod, _
                                                     True) 'true to skip filter settings 
 
-                            ' The placeholder's entry is taken to be the last item added. Its
-                            ' target directory is kept as an empty directory and the entry
-                            ' itself is removed, so the placeholder path is not left in the
-                            ' results.
-                            If _sourceAndTarget.Count > 0 Then
+                            ' When the placeholder was added, it is the last item. Its target
+                            ' directory is kept as an empty directory and the entry itself is
+                            ' removed, so the placeholder path is not left in the results. A
+                            ' placeholder that was filtered out adds nothing.
+                            If _sourceAndTarget.Count > pairsBeforePlaceholder Then
 
                                 'retrieve the unused target directory path
                                 Dim SAT As SourceAndTarget.CollectionItems = _sourceAndTarget(_sourceAndTarget.Count - 1)
@@ -624,6 +625,7 @@ Public Class FileAndDirectoryPaths
 
                                 'remove the unused target file
                                 _sourceAndTarget.Remove(_sourceAndTarget.Count - 1)
+                                _pathsCount = _sourceAndTarget.Count
 
                             End If
                         End If
@@ -965,9 +967,10 @@ Public Class FileAndDirectoryPaths
                 For Each exclusion In directoryExclusionItems
                     Select Case exclusion.ExcludeType
                         Case System.IO.SearchOption.AllDirectories
-                            ' A plain prefix match on the normalized text covers the folder
-                            ' and all its subfolders.
-                            If currentDirectoryName.StartsWith(exclusion.DirectoryPath.ToLower.Replace(" ", "")) Then
+                            ' A prefix match on the normalized text, ending at a separator,
+                            ' covers the folder and all its subfolders but not a sibling
+                            ' folder whose name starts with the same text.
+                            If (currentDirectoryName & Path.DirectorySeparatorChar).StartsWith(exclusion.DirectoryPath.ToLower.Replace(" ", "").TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar) Then
                                 'do nothing, directory is contained in excluded directory
                                 Exit Sub
                             End If
@@ -1080,7 +1083,8 @@ Public Class FileAndDirectoryPaths
                                              Me._targetPathFindAndReplace)
                     End If
 
-                    _pathsCount += 1
+                    ' Counts the pairs kept; a duplicate target is removed again by Add.
+                    _pathsCount = _sourceAndTarget.Count
 
                 Catch ex As Exception
                     Throw 'throw the uncaught exception

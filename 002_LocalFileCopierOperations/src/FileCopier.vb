@@ -149,6 +149,12 @@ Public Class FileCopier
 
             _cncList = New List(Of CouldNotCopy)
             _stpList = New List(Of SourceTargetPaths)
+            _brd = Nothing
+
+            _residualBytes = 0
+            _remainingSecondsEventRaised = False
+            _fileTransferElapsedTimer = Nothing
+            _secondsRemaining = Nothing
 
             _emptyDirectoriesCreated = Nothing
 
@@ -242,7 +248,7 @@ Public Class FileCopier
                         ' already up to date add nothing. Placeholder entries are excluded.
                         Dim cumulativeBytesForDrive As Long = (From ci In fci.GetEnumerable _
                                            Where ci.SourceFileInfo.Name <> Utilities.PlaceholderFileName AndAlso _
-                                                 Path.GetPathRoot(ci.TargetFileInfo.FullName) = driveLetter AndAlso _
+                                                 Path.GetPathRoot(ci.TargetFileInfo.FullName).ToUpper = driveLetter AndAlso _
                                                  ci.CopyThisFile = True _
                                            Select ci.SourceFileInfo.Length).Sum
 
@@ -303,11 +309,12 @@ Public Class FileCopier
                         Next
                     End If
 
-                    '...Empty directories have no files, so make sure and account for them. Since
-                    '   all directories created must receive a file at some point, just account for
-                    '   them in the TotalCount property...
+                    '...The total counts the files that will be copied, as _fileCopiedCount does.
+                    '   Placeholders for empty directories, missing sources and targets that are
+                    '   already up to date are left out...
 
-                    _totalCount = _stpList.Count
+                    _totalCount = (From ci In fci.GetEnumerable
+                                   Where ci.CopyThisFile = True AndAlso Not ci.SourceFileInfo.Name.Contains(Utilities.PlaceholderFileName)).Count
 
                     '...If the copy order is set, reorder the IEnumerable...
 
@@ -589,7 +596,7 @@ Public Class FileCopier
 
                 '...Open my streams and do the work...
 
-                Using fsSource As New FileStream(source.FullName, FileMode.Open)
+                Using fsSource As New FileStream(source.FullName, FileMode.Open, FileAccess.Read)
                     Using fsTarget As New FileStream(target.FullName, FileMode.Create)
 
                         Dim flp As Long = fsSource.Length

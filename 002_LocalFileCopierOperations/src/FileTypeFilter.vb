@@ -22,13 +22,13 @@
             Else
                 Dim filteredExtensions As New List(Of String)
                 For Each Filter As String In _filters
-                    ' Strips every asterisk and dot, then lowercases, so "*.TXT", ".txt" and "txt"
-                    ' all become "*.txt" and are kept once; "tar.gz" becomes "*.targz".
-                    If Not filteredExtensions.Contains(If(prefaceWithAsterisk, "*.", ".") & Filter.Replace("*", "").Replace(".", "").ToLower) Then
+                    ' Strips the leading asterisks and dots, then lowercases, so "*.TXT", ".txt"
+                    ' and "txt" all become "*.txt" and are kept once; "tar.gz" becomes "*.tar.gz".
+                    If Not filteredExtensions.Contains(If(prefaceWithAsterisk, "*.", ".") & Filter.TrimStart("*"c, "."c).ToLower) Then
                         If prefaceWithAsterisk Then
-                            filteredExtensions.Add("*." & Filter.Replace("*", "").Replace(".", "").ToLower)
+                            filteredExtensions.Add("*." & Filter.TrimStart("*"c, "."c).ToLower)
                         Else
-                            filteredExtensions.Add("." & Filter.Replace("*", "").Replace(".", "").ToLower)
+                            filteredExtensions.Add("." & Filter.TrimStart("*"c, "."c).ToLower)
                         End If
                     End If
                 Next

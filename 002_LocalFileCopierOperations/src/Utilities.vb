@@ -12,8 +12,8 @@ Friend NotInheritable Class Utilities
       End If
       Dim di As New IO.DirectoryInfo(directoryToTest)
       If Not (di.Exists) Then Throw New IO.DirectoryNotFoundException("The directory could not be located.")
-      ' Any file named Test.tmp already in the folder is deleted by this check.
-      Dim fi As New IO.FileInfo(IO.Path.Combine(di.FullName, "Test.tmp"))
+      ' A new unique name, so that no file already in the folder is touched by this check.
+      Dim fi As New IO.FileInfo(IO.Path.Combine(di.FullName, Guid.NewGuid.ToString & ".tmp"))
       If fi.Exists Then
         fi.Delete()
       End If
@@ -54,10 +54,10 @@ Friend NotInheritable Class Utilities
   Public Shared Function GetShortString(ByVal str As String, ByVal maxLength As Integer) As String
     If str Is Nothing Then Return ""
     If str.Length <= maxLength Then Return str
-    Dim len1 As Integer = CInt(maxLength / 2 - 2.5)
-    ' With maxLength 21, each side keeps CInt(8.0) = 8 characters, and with " ... " the result is
-    ' 21 characters.
-    Dim len2 As Integer = str.Length - CInt(maxLength / 2 - 2.5)
+    Dim len1 As Integer = Math.Max(0, (maxLength - 5) \ 2)
+    ' With maxLength 21, each side keeps 8 characters, and with " ... " the result is 21
+    ' characters; with 20, each side keeps 7.
+    Dim len2 As Integer = str.Length - len1
     Dim sb As New Text.StringBuilder
     sb.AppendFormat("{0} ... {1}", str.Substring(0, len1), str.Substring(len2))
     Return sb.ToString

@@ -63,8 +63,10 @@ Public Class FileAndDirectoryPathsTests
             saved.FilenamesToExclude.Add("desktop.ini")
             saved.FolderExclusions.Add(temp.Path, SearchOption.TopDirectoryOnly)
             Dim setupFile As String = Path.Combine(temp.Path, "setup.bin")
+            Dim usersFile As String = temp.WriteFile("Test.tmp", "the user's own")
 
             saved.SaveToBinary(setupFile)
+            Assert.Equal("the user's own", File.ReadAllText(usersFile))
             Dim loaded As New FileAndDirectoryPaths
             loaded.LoadFromBinary(setupFile)
 

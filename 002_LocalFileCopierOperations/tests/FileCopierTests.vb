@@ -17,12 +17,16 @@ Public Class FileCopierTests
             Dim emptyDirectory As New DirectoryInfo(Path.Combine(dst, "nothing-in-it"))
             Dim copier As New FileCopier With {.EmptyDirectories = {emptyDirectory}}
 
-            Dim run = RunCopier(copier, pairs, FileCopier.FileCopyOrder.DescendingBySize)
+            Dim run As Tuple(Of FileCopier.OperationCompleteEventArgs, FileCopier.ProgressChangedEventArgs)
+            ' A source that is held open elsewhere for reading is still backed up.
+            Using otherReader As New FileStream(small, FileMode.Open, FileAccess.Read, FileShare.Read)
+                run = RunCopier(copier, pairs, FileCopier.FileCopyOrder.DescendingBySize)
+            End Using
             Dim e As FileCopier.OperationCompleteEventArgs = run.Item1
 
             Assert.Null(e.OperationException)
             Assert.False(e.UserCancel)
-            Assert.True(run.Item2 > 0, "ProgressChanged was not raised before OperationComplete.")
+            Assert.NotNull(run.Item2)
             Assert.Equal("alpha", File.ReadAllText(Path.Combine(dst, "small.txt")))
             Assert.Equal(File.ReadAllText(large), File.ReadAllText(Path.Combine(dst, "sub", "large.txt")))
             Assert.Equal(0L, New FileInfo(Path.Combine(dst, "empty.txt")).Length)
@@ -56,8 +60,10 @@ Public Class FileCopierTests
             Assert.Equal({changed}, BackedUpSources(newer))
             Assert.Equal("after, and longer", File.ReadAllText(Path.Combine(temp.Path, "dst", "changed.txt")))
 
-            Dim overwrite = RunCopier(copier, pairsFor(ILocalFileCopy.ActionIfTargetExists.OverwriteTarget)).Item1
-            Assert.Equal({changed, unchanged}, BackedUpSources(overwrite))
+            Dim overwrite = RunCopier(copier, pairsFor(ILocalFileCopy.ActionIfTargetExists.OverwriteTarget))
+            Assert.Equal({changed, unchanged}, BackedUpSources(overwrite.Item1))
+            ' The bytes copied are this run's alone: "same" and "after, and longer".
+            Assert.Equal(21L, overwrite.Item2.TotalCumulativeBytes)
         End Using
     End Sub
 
@@ -79,11 +85,16 @@ Public Class FileCopierTests
     Public Sub StartOperation_EndsWithAnException_WhenTheTargetDriveIsTooSmall()
         Using temp As New TempFolder
             Dim source As String = temp.WriteFile("a.txt", "some bytes")
-            Dim copier As New FileCopier With {.MaxDrivePctToConsiderUsable = 0.000000000000001}
+            Dim copier As New FileCopier
+            RunCopier(copier, {New CopyPair(source, Path.Combine(temp.Path, "first", "a.txt"), ILocalFileCopy.ActionIfTargetExists.OverwriteTarget)})
+            copier.MaxDrivePctToConsiderUsable = 0.000000000000001
 
             Dim e = RunCopier(copier, {New CopyPair(source, Path.Combine(temp.Path, "dst", "a.txt"), ILocalFileCopy.ActionIfTargetExists.OverwriteTarget)}).Item1
 
             Assert.IsType(Of IOException)(e.OperationException)
+            ' Nothing of the earlier run is reported as this one's.
+            Assert.Null(e.BackupReportData)
+            Assert.Equal(TimeSpan.Zero, e.Elapsed)
             Assert.EndsWith("is not large enough.", e.OperationException.Message)
             Assert.False(File.Exists(Path.Combine(temp.Path, "dst", "a.txt")))
         End Using

@@ -22,15 +22,15 @@ Friend Module Copying
 
     ''' <summary>
     ''' Runs a copy to its end, with the completion marshalled back to this thread as it is to a
-    ''' form's; returns the completion and the number of progress reports before it.
+    ''' form's; returns the completion and the last progress report before it.
     ''' </summary>
     Public Function RunCopier(ByVal copier As FileCopier, ByVal pairs As IEnumerable(Of ILocalFileCopy),
                               Optional ByVal order As FileCopier.FileCopyOrder = FileCopier.FileCopyOrder.SourceFilePath,
-                              Optional ByVal cancelAtOnce As Boolean = False) As Tuple(Of FileCopier.OperationCompleteEventArgs, Integer)
+                              Optional ByVal cancelAtOnce As Boolean = False) As Tuple(Of FileCopier.OperationCompleteEventArgs, FileCopier.ProgressChangedEventArgs)
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim result As FileCopier.OperationCompleteEventArgs = Nothing
-        Dim progressReports As Integer = 0
-        Dim onProgress As FileCopier.ProgressChangedEventHandler = Sub(s, e) If result Is Nothing Then progressReports += 1
+        Dim lastProgress As FileCopier.ProgressChangedEventArgs = Nothing
+        Dim onProgress As FileCopier.ProgressChangedEventHandler = Sub(s, e) If result Is Nothing Then lastProgress = e
         Dim onComplete As FileCopier.OperationCompleteEventHandler = Sub(s, e) result = e
         AddHandler copier.ProgressChanged, onProgress
         AddHandler copier.OperationComplete, onComplete
@@ -42,7 +42,7 @@ Friend Module Copying
             RemoveHandler copier.ProgressChanged, onProgress
             RemoveHandler copier.OperationComplete, onComplete
         End Try
-        Return Tuple.Create(result, progressReports)
+        Return Tuple.Create(result, lastProgress)
     End Function
 
 End Module
