@@ -749,7 +749,7 @@ Public Class FileAndDirectoryPaths
 
         Try
             If Not _sourceAndTarget Is Nothing Then
-                Dim XXX As XElement = Nothing
+                Dim XResultLFC As XElement = Nothing
 
                 If includeOutput Then
 
@@ -794,13 +794,13 @@ Public Class FileAndDirectoryPaths
 
                         XInput = New XElement("Output")
                         With XInput
-                            .Add(Me._sourceAndTarget.GetXML) 'return xml element as represented by the object
+                            .Add(_sourceAndTarget.GetXML) 'return xml element as represented by the object
                         End With
                         .Add(XInput)
                     End With
 
                     If Not XLFC Is Nothing Then
-                        XXX = XLFC
+                        XResultLFC = XLFC
                     End If
 
                 Else
@@ -852,13 +852,13 @@ Public Class FileAndDirectoryPaths
                     End With
 
                     If Not XLFC Is Nothing Then
-                        XXX = XLFC
+                        XResultLFC = XLFC
                     End If
 
                 End If
 
-                If Not XXX Is Nothing Then
-                    xResults = XXX
+                If Not XResultLFC Is Nothing Then
+                    xResults = XResultLFC
                 Else
                     'just return null
                 End If
@@ -1252,7 +1252,7 @@ Public Class FileAndDirectoryPaths
             Try
                 If index > Count - 1 OrElse index < 0 Then
                     Throw New ArgumentOutOfRangeException _
-                        ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                        ("Index", "The collection does not contain this index." & vbCrLf)
                 Else
                     List.RemoveAt(index)
                 End If
@@ -1359,7 +1359,7 @@ Public Class FileAndDirectoryPaths
                 Try
                     If index > Count - 1 OrElse index < 0 Then
                         Throw New ArgumentOutOfRangeException _
-                            ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                            ("Index", "The collection does not contain this index." & vbCrLf)
                     Else
                         Return CType(List(index), CollectionItems)
                     End If
@@ -1438,14 +1438,14 @@ Public Class FileAndDirectoryPaths
                     ElseIf String.IsNullOrWhiteSpace(Path.GetPathRoot(sourceFilePath)) OrElse Path.GetPathRoot(sourceFilePath).Length < 3 Then
                         'if using shared directory, will return a root of "\" with a length of one
                         Throw New ArgumentException("The source file path must be an absolute path." _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(34) & sourceFilePath & Chr(34))
+                                                    & vbCrLf _
+                                                    & vbCrLf _
+                                                    & ControlChars.Quote & sourceFilePath & ControlChars.Quote)
                     ElseIf targetDirectoryPath.Contains(":\") = False Then
                         Throw New ArgumentException("The target directory path must be an absolute path." _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(34) & targetDirectoryPath & Chr(34))
+                                                    & vbCrLf _
+                                                    & vbCrLf _
+                                                    & ControlChars.Quote & targetDirectoryPath & ControlChars.Quote)
                     ElseIf targetDirectoryPath.Contains("\\") Then
                         Throw New ArgumentException("The target directory path must a local directory specification.")
                     Else
@@ -1463,9 +1463,9 @@ Public Class FileAndDirectoryPaths
                         'get drive letter of file path
                         If String.IsNullOrWhiteSpace(Path.GetPathRoot(fi.FullName)) Then
                             Throw New IO.IOException("The source file drive is malformed." _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(34) & sourceFilePath & Chr(34))
+                                                    & vbCrLf _
+                                                    & vbCrLf _
+                                                    & ControlChars.Quote & sourceFilePath & ControlChars.Quote)
                         End If
 
                         sDriveLetter = Path.GetPathRoot(fi.FullName)
@@ -1486,9 +1486,9 @@ Public Class FileAndDirectoryPaths
                         'get drive letter of file path
                         If String.IsNullOrWhiteSpace(Path.GetPathRoot(fi.FullName)) Then
                             Throw New IO.IOException("The target directory path must be an absolute path." _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(13) & Chr(10) _
-                                                    & Chr(34) & sourceFilePath & Chr(34))
+                                                    & vbCrLf _
+                                                    & vbCrLf _
+                                                    & ControlChars.Quote & sourceFilePath & ControlChars.Quote)
                         End If
 
                         sDriveLetter = Path.GetPathRoot(fi.FullName)
@@ -1533,7 +1533,7 @@ Public Class FileAndDirectoryPaths
             Public Overrides Function ToString() As String
                 Return String.Format("Source File Path: {0}{1}Target Directory Path: {2}{1}Target Path Method: {3}",
                                      Me._sourceFilePath,
-                                     Chr(13) & Chr(10),
+                                     vbCrLf,
                                      Me._targetDirectoryPath,
                                      Me._targetPathMethod)
             End Function
@@ -1588,7 +1588,7 @@ Public Class FileAndDirectoryPaths
             Try
                 If index > Count - 1 OrElse index < 0 Then
                     Throw New ArgumentOutOfRangeException _
-                        ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                        ("Index", "The collection does not contain this index." & vbCrLf)
                 Else
                     List.RemoveAt(index)
                 End If
@@ -1682,7 +1682,7 @@ Public Class FileAndDirectoryPaths
                 Try
                     If index > Count - 1 OrElse index < 0 Then
                         Throw New ArgumentOutOfRangeException _
-                            ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                            ("Index", "The collection does not contain this index." & vbCrLf)
                     Else
                         Return CType(List(index), CollectionItems)
                     End If
@@ -1775,21 +1775,21 @@ Public Class FileAndDirectoryPaths
                         'since the source directory path is not a shared directory
                         'and since it is not drive / root specification, then it is malformed
                         Throw New IO.IOException("DirectoryCopySetup Exception: " _
-                                                 & Chr(13) & Chr(10) _
-                                                 & Chr(13) & Chr(10) _
+                                                 & vbCrLf _
+                                                 & vbCrLf _
                                                  & "The source directory drive specified is malformed." _
-                                                 & Chr(13) & Chr(10) _
-                                                 & Chr(13) & Chr(10) _
+                                                 & vbCrLf _
+                                                 & vbCrLf _
                                                  & sourceDirectoryPath)
                     ElseIf cDriveLetters.Contains(sDrive2) = False Then
                         'since the target directory path is not a shared directory
                         'and since it is not drive / root specification, then it is malformed
                         Throw New IO.IOException("DirectoryCopySetup Exception: " _
-                                                 & Chr(13) & Chr(10) _
-                                                 & Chr(13) & Chr(10) _
+                                                 & vbCrLf _
+                                                 & vbCrLf _
                                                  & "The target directory drive specified is malformed." _
-                                                 & Chr(13) & Chr(10) _
-                                                 & Chr(13) & Chr(10) _
+                                                 & vbCrLf _
+                                                 & vbCrLf _
                                                  & targetDirectoryPath)
                     End If
 
@@ -1804,9 +1804,9 @@ Public Class FileAndDirectoryPaths
                     'get drive letter of file path
                     If String.IsNullOrWhiteSpace(Path.GetPathRoot(fi.FullName)) Then
                         Throw New IO.IOException("The source directory path must be an absolute path." _
-                                                & Chr(13) & Chr(10) _
-                                                & Chr(13) & Chr(10) _
-                                                & Chr(34) & sourceDirectoryPath & Chr(34))
+                                                & vbCrLf _
+                                                & vbCrLf _
+                                                & ControlChars.Quote & sourceDirectoryPath & ControlChars.Quote)
                     End If
 
                     Dim sDriveLetter As String = Path.GetPathRoot(fi.FullName)
@@ -1826,9 +1826,9 @@ Public Class FileAndDirectoryPaths
                     'get drive letter of file path
                     If String.IsNullOrWhiteSpace(Path.GetPathRoot(fi.FullName)) Then
                         Throw New IO.IOException("The target directory path must be an absolute path." _
-                                                & Chr(13) & Chr(10) _
-                                                & Chr(13) & Chr(10) _
-                                                & Chr(34) & targetDirectoryPath & Chr(34))
+                                                & vbCrLf _
+                                                & vbCrLf _
+                                                & ControlChars.Quote & targetDirectoryPath & ControlChars.Quote)
                     End If
 
                     sDriveLetter = Path.GetPathRoot(fi.FullName)
@@ -1905,7 +1905,7 @@ Public Class FileAndDirectoryPaths
                 If String.IsNullOrWhiteSpace(textToFind) Then
                     Throw New ArgumentException("The text to find cannot be null or empty.")
                 ElseIf textToReplaceWith Is Nothing Then
-                    Throw New ArgumentNullException("Text To Replace With", "Cannot be null." & Chr(13) & Chr(10))
+                    Throw New ArgumentNullException("Text To Replace With", "Cannot be null." & vbCrLf)
                 End If
 
                 'normalize both the to find and to replace strings
@@ -2022,7 +2022,7 @@ Public Class FileAndDirectoryPaths
             Try
                 If index > Count - 1 OrElse index < 0 Then
                     Throw New ArgumentOutOfRangeException _
-                        ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                        ("Index", "The collection does not contain this index." & vbCrLf)
                 Else
                     List.RemoveAt(index)
                 End If
@@ -2113,7 +2113,7 @@ Public Class FileAndDirectoryPaths
                 Try
                     If index > Count - 1 OrElse index < 0 Then
                         Throw New ArgumentOutOfRangeException _
-                            ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                            ("Index", "The collection does not contain this index." & vbCrLf)
                     Else
                         Return CType(List(index), CollectionItems)
                     End If
@@ -2238,7 +2238,7 @@ Public Class FileAndDirectoryPaths
             Try
                 If index > Count - 1 OrElse index < 0 Then
                     Throw New ArgumentOutOfRangeException _
-                        ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                        ("Index", "The collection does not contain this index." & vbCrLf)
                 Else
                     List.RemoveAt(index)
                 End If
@@ -2328,7 +2328,7 @@ Public Class FileAndDirectoryPaths
                 Try
                     If index > Count - 1 OrElse index < 0 Then
                         Throw New ArgumentOutOfRangeException _
-                            ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                            ("Index", "The collection does not contain this index." & vbCrLf)
                     Else
                         Return CType(List(index), CollectionItems)
                     End If
@@ -2450,7 +2450,7 @@ Public Class FileAndDirectoryPaths
             Try
                 If index > Count - 1 OrElse index < 0 Then
                     Throw New ArgumentOutOfRangeException _
-                        ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                        ("Index", "The collection does not contain this index." & vbCrLf)
                 Else
                     List.RemoveAt(index)
                 End If
@@ -2548,7 +2548,7 @@ Public Class FileAndDirectoryPaths
                 Try
                     If index > Count - 1 OrElse index < 0 Then
                         Throw New ArgumentOutOfRangeException _
-                            ("Index", "The collection does not contain this index." & Chr(13) & Chr(10))
+                            ("Index", "The collection does not contain this index." & vbCrLf)
                     Else
                         Return CType(List(index), CollectionItems)
                     End If
@@ -2673,7 +2673,7 @@ Public Class FileAndDirectoryPaths
                             ' bgw_DoWork.
                             Me._targetFilePath = Me._targetFilePath.Replace(pathReplace.Find, pathReplace.Replace)
                         Else
-                            Throw New ArgumentException($"The path replacement failed: The {Chr(34)}find{Chr(34)} is not in the target file path.")
+                            Throw New ArgumentException($"The path replacement failed: The ""find"" is not in the target file path.")
                         End If
 
                         'are there any double backslashes in the targetFilePath?
@@ -2742,7 +2742,7 @@ Public Class FileAndDirectoryPaths
             Public Overrides Function ToString() As String
                 Return String.Format("Source Path: {0}{1}Target Path: {2}{1}Update Action: {3}",
                                      Me._sourceFilePath,
-                                     Chr(13) & Chr(10),
+                                     vbCrLf,
                                      Me._targetFilePath,
                                      Me._updateAction.ToString)
             End Function
@@ -2835,9 +2835,9 @@ Public Class FileAndDirectoryPaths
                 ' use start and end node, then add directory and
                 ' file id elements to the start node.
                 If enumerable Is Nothing Then
-                    Throw New ArgumentNullException("IEnumerable(Of PathExceptions)", "Cannot be null." & Chr(13) & Chr(10))
+                    Throw New ArgumentNullException("IEnumerable(Of PathExceptions)", "Cannot be null." & vbCrLf)
                 ElseIf enumerable.Count = 0 Then
-                    Throw New ArgumentOutOfRangeException("IEnumerable(Of PathExceptions)", "Cannot be empty." & Chr(13) & Chr(10))
+                    Throw New ArgumentOutOfRangeException("IEnumerable(Of PathExceptions)", "Cannot be empty." & vbCrLf)
                 Else
 
                     Dim xELEMENT As XElement = New XElement("PathExceptions")
