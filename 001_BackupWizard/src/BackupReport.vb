@@ -10,7 +10,7 @@ Public Class BackupReport
         DevExpress.Skins.SkinManager.EnableFormSkins()
     End Sub
 
-    Private Sub ViewCannotCopy_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub BackupReport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Set stringToShow before showing the dialog, because it is read only here. It must not be
         ' Nothing, and a blank report closes the dialog.
         If stringToShow.Trim() = "" Then

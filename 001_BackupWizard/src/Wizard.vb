@@ -458,7 +458,7 @@ Public Class Wizard
                 Catch ex As Exception
                     ' Matching is on the exact exception message, so any other failure shows no
                     ' message box but still cancels the page change.
-                    If ex.Message.ToString = "Access to the path '" & DestinationPath & "' is denied." Then
+                    If ex.Message = "Access to the path '" & DestinationPath & "' is denied." Then
                         XtraMessageBox.Show("Access to the path '" & DestinationPath & "' is denied." & vbCrLf & vbCrLf & "Try using a different external drive.", "Program Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     ElseIf ex.Message.Contains("The media is write protected.") Then
                         XtraMessageBox.Show("The drive you are trying to use (" & System.IO.Path.GetPathRoot(DestinationPath) & ") is write protected, meaning it cannot be written to." & vbCrLf & vbCrLf & "Some USB memory sticks have a switch on the side to turn on/off write protection, if so ensure it is set correctly." & vbCrLf & vbCrLf & "If not try using a different external drive.", "Program Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -477,7 +477,7 @@ Public Class Wizard
                     TestFile.Close()
                     IO.File.Delete(TestFilePath)
                 Catch ex As Exception
-                    If ex.Message.ToString = "Access to the path '" & TestFilePath & "' is denied." Then
+                    If ex.Message = "Access to the path '" & TestFilePath & "' is denied." Then
                         XtraMessageBox.Show("Access to the path '" & DestinationPath & "' is denied." & vbCrLf & vbCrLf & "Try using a different external drive.", "Program Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     ElseIf ex.Message.Contains("The media is write protected.") Then
                         XtraMessageBox.Show("The drive you are trying to use (" & System.IO.Path.GetPathRoot(DestinationPath) & ") is write protected, meaning it cannot be written to." & vbCrLf & vbCrLf & "Some USB memory sticks have a switch on the side to turn on/off write protection, if so ensure it is set correctly." & vbCrLf & vbCrLf & "If not try using a different external drive.", "Program Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -1079,10 +1079,10 @@ Public Class Wizard
             convertedSize = (bytes / 1024).ToString("n0") & " Kb"
         ElseIf (bytes >= (1024 ^ 2)) AndAlso (bytes < (1024 ^ 3)) Then
             convertedSize = (bytes / (1024 ^ 2)).ToString("n1") & " Mb"
-        ElseIf (bytes >= (1024 ^ 3)) AndAlso (bytes < (CLng(1024) ^ 4)) Then
+        ElseIf (bytes >= (1024 ^ 3)) AndAlso (bytes < (1024 ^ 4)) Then
             convertedSize = (bytes / (1024 ^ 3)).ToString("n2") & " Gb"
         Else
-            convertedSize = (bytes / (CLng(1024) ^ 4)).ToString("n1") & " Tb"
+            convertedSize = (bytes / (1024 ^ 4)).ToString("n1") & " Tb"
         End If
 
         Return convertedSize
